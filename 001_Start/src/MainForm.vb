@@ -39,6 +39,56 @@ Partial Public Class MainForm
     Dim mTextTeil2 As String
     Dim mEreignisanzeigeProzessID As String
     Dim mUpdateControlURL As String
+    Dim mKeineNews As Boolean
+
+    Sub MainFormLoad(sender As Object, e As EventArgs) Handles MyBase.Load
+        mInstalVerzeichnisBackSlash = System.Windows.Forms.Application.StartupPath
+        If Not mInstalVerzeichnisBackSlash.EndsWith(IO.Path.DirectorySeparatorChar) Then mInstalVerzeichnisBackSlash &= IO.Path.DirectorySeparatorChar
+        mMessagetext = ""
+
+        mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
+        mStartVersion = IO.File.ReadAllText(mFileName).Trim
+        mFundstelle = mStartVersion.IndexOf("_")
+        txt = mStartVersion.Substring(0, Math.Max(mFundstelle, 0))
+        mAutoUpdate = (txt.IndexOf("n") = -1)
+        mOnline = (txt.IndexOf("o") = -1)
+        mFlexibel = (txt.IndexOf("f") = -1)
+        mKeineNews = (txt.IndexOf("k") > -1)
+        mStartVersion = mStartVersion.Substring(mFundstelle + 1)
+
+        mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\VerwaltungVersion.txt"
+        mVerwaltungVersion = IO.File.ReadAllText(mFileName).Trim
+        mVerwaltungsUpdateInstallieren = mVerwaltungVersion.StartsWith("x")
+        mVerwaltungVersion = mVerwaltungVersion.Substring(mVerwaltungVersion.IndexOf("_") + 1)
+
+        mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\AllgemeinVersion.txt"
+        mAllgemeinVersion = IO.File.ReadAllText(mFileName).Trim
+
+        mUpdateControlURL = "https://www.bildungsserver.example/informatik/s2020"
+        mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\UpdateControlURL.txt"
+        If IO.File.Exists(mFileName) Then mUpdateControlURL = IO.File.ReadAllText(mFileName).Trim
+
+        mMeineIP = ""
+        Try
+            For Each mAdresse As IPAddress In Dns.GetHostAddresses(Dns.GetHostName())
+                If mAdresse.AddressFamily = Sockets.AddressFamily.InterNetwork Then mMeineIP = mAdresse.ToString : Exit For
+            Next
+        Catch ex As Exception
+        End Try
+
+        mDownloadDateiListe = New String() {"startupdate.txt", "allgemeinupdate.txt", "allgemein.zip", "verwaltungupdate.txt", "verwaltung.zip", "installupdate.txt"}
+        ReDim mDownloadURLListe(mDownloadDateiListe.Length - 1)
+        For i As Integer = 0 To mDownloadDateiListe.Length - 1
+            mDownloadURLListe(i) = mUpdateControlURL & "/" & mDownloadDateiListe(i)
+        Next
+
+        If mOnline And TestWebConnection() = 1 Then
+            mStartDownload = -1
+            StartNextDownload()
+        Else
+            StartMenueStarten()
+        End If
+    End Sub
 
     Public Sub StartNextDownload()
         mStartDownload += 1
@@ -100,7 +150,7 @@ Partial Public Class MainForm
 
                 Dim extract As New Process
                 extract.StartInfo.FileName = mInstalVerzeichnisBackSlash & "Programme\7-Zip\7z.exe"
-                extract.StartInfo.Arguments = "x -aoa -y  " + mInstalVerzeichnisBackSlash + "Download\allgemein.zip -o" + mInstalVerzeichnisBackSlash
+                extract.StartInfo.Arguments = "x -aoa -y  " + Chr(34) + mInstalVerzeichnisBackSlash + "Download\allgemein.zip" + Chr(34) + " -o" + mInstalVerzeichnisBackSlash
                 extract.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                 extract.Start()
                 'Wait for streaming to end.
@@ -152,7 +202,7 @@ Partial Public Class MainForm
 
                 Dim extract As New Process
                 extract.StartInfo.FileName = mInstalVerzeichnisBackSlash & "Programme\7-Zip\7z.exe"
-                extract.StartInfo.Arguments = "x -aoa -y  " + mInstalVerzeichnisBackSlash + "Download\verwaltung.zip -o" + mInstalVerzeichnisBackSlash + "Programme\PStart\"
+                extract.StartInfo.Arguments = "x -aoa -y  " + Chr(34) + mInstalVerzeichnisBackSlash + "Download\verwaltung.zip" + Chr(34) + " -o" + Chr(34) + mInstalVerzeichnisBackSlash + "Programme\PStart" + Chr(34)
                 extract.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                 extract.Start()
                 'Wait for streaming to end.
@@ -220,63 +270,7 @@ Partial Public Class MainForm
                     mMessagetext = ""
                     End
                 Else
-                    mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartEigen.txt"
-                    If (IO.File.Exists(mFileName)) Then
-                        mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\StartEigen.xml"
-                        If (IO.File.Exists(mFileName)) Then
-                            txt = IO.File.ReadAllText(mFileName)
-                            mFundstelle = txt.IndexOf("   Eigenes Men&#xFC;")
-                            If (mFundstelle = -1) Then
-                                mFundstelle = txt.IndexOf("<title>")
-                                mTextTeil1 = txt.Substring(0, mFundstelle)
-                                mTextTeil2 = txt.Substring(mFundstelle, txt.Length - mTextTeil1.Length)
-                                mFundstelle = mTextTeil2.IndexOf("</panel>")
-                                mTextTeil2 = mTextTeil2.Substring(mFundstelle, mTextTeil2.Length - mFundstelle)
-                                txt = mTextTeil1 + "<title>Informatikstick  " + mStartVersion.Trim + "  IP: " + mMeineIP + "   Eigenes Men&#xFC;</title>" + mTextTeil2
-                                IO.File.WriteAllText(mFileName, txt)
-                            End If
-                        End If
-                        If (mMessagetext.Length > 0) Then
-                            mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, 1, False, -1).ToString()
-                            Try
-                                AppActivate(mEreignisanzeigeProzessID)
-                            Catch ex As Exception
-                            End Try
-                        End If
-                        mMessagetext = ""
-                        mStartProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Start.exe StartEigen", AppWinStyle.MinimizedFocus, False, -1).ToString()
-                        mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartProzessID.txt"
-                        Dim meinStreamWriter_Start As New StreamWriter(mFileName)
-                        meinStreamWriter_Start.WriteLine(mStartProzessID)
-                        meinStreamWriter_Start.Close()
-                        End
-                    Else
-                        If (mMessagetext.Length > 0) Then
-                            mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, 1, False, -1).ToString()
-                            Try
-                                AppActivate(mEreignisanzeigeProzessID)
-                            Catch ex As Exception
-                            End Try
-                        End If
-                        mMessagetext = ""
-
-                    End If
-                    If mFlexibel Then
-                        Einstellungen()
-                    End If
-
-
-                    mStartProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\START.exe START", AppWinStyle.MinimizedFocus, False, -1).ToString()
-                    Try
-                        AppActivate(mStartProzessID)
-                    Catch ex As Exception
-                    End Try
-
-                    mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartProzessID.txt"
-                    Dim meinStreamWriter_Start2 As New StreamWriter(mFileName)
-                    meinStreamWriter_Start2.WriteLine(mStartProzessID.Trim)
-                    meinStreamWriter_Start2.Close()
-                    End
+                    StartMenueStarten()
                 End If
 
             End If
@@ -285,12 +279,97 @@ Partial Public Class MainForm
         End If
         StartNextDownload()
     End Sub
+
+    Sub StartMenueStarten()
+        mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartEigen.txt"
+        If (IO.File.Exists(mFileName)) Then
+            mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\StartEigen.xml"
+            If (IO.File.Exists(mFileName)) Then
+                txt = IO.File.ReadAllText(mFileName)
+                mFundstelle = txt.IndexOf("   Eigenes Men&#xFC;")
+                If (mFundstelle = -1) Then
+                    mFundstelle = txt.IndexOf("<title>")
+                    mTextTeil1 = txt.Substring(0, mFundstelle)
+                    mTextTeil2 = txt.Substring(mFundstelle, txt.Length - mTextTeil1.Length)
+                    mFundstelle = mTextTeil2.IndexOf("</panel>")
+                    mTextTeil2 = mTextTeil2.Substring(mFundstelle, mTextTeil2.Length - mFundstelle)
+                    txt = mTextTeil1 + "<title>Informatikstick  " + mStartVersion.Trim + "  IP: " + mMeineIP + "   Eigenes Men&#xFC;</title>" + mTextTeil2
+                    IO.File.WriteAllText(mFileName, txt)
+                End If
+            End If
+            If (mMessagetext.Length > 0) Then
+                mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, 1, False, -1).ToString()
+                Try
+                    AppActivate(mEreignisanzeigeProzessID)
+                Catch ex As Exception
+                End Try
+            End If
+            mMessagetext = ""
+            mStartProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Start.exe StartEigen", AppWinStyle.MinimizedFocus, False, -1).ToString()
+            mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartProzessID.txt"
+            Dim meinStreamWriter_Start As New StreamWriter(mFileName)
+            meinStreamWriter_Start.WriteLine(mStartProzessID)
+            meinStreamWriter_Start.Close()
+            End
+        Else
+            If (mMessagetext.Length > 0) Then
+                mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, 1, False, -1).ToString()
+                Try
+                    AppActivate(mEreignisanzeigeProzessID)
+                Catch ex As Exception
+                End Try
+            End If
+            mMessagetext = ""
+
+        End If
+        If mFlexibel Then
+            Einstellungen()
+        End If
+
+
+        mStartProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Start.exe START", AppWinStyle.MinimizedFocus, False, -1).ToString()
+        Try
+            AppActivate(mStartProzessID)
+        Catch ex As Exception
+        End Try
+
+        mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartProzessID.txt"
+        Dim meinStreamWriter_Start2 As New StreamWriter(mFileName)
+        meinStreamWriter_Start2.WriteLine(mStartProzessID.Trim)
+        meinStreamWriter_Start2.Close()
+        End
+    End Sub
+
+    Sub prznofkInfoUpdate()
+        nofkInfo = ""
+        If mAutoUpdate = False Then nofkInfo += "n"
+        If mOnline = False Then nofkInfo += "o"
+        If mFlexibel = False Then nofkInfo += "f"
+        If mKeineNews = True Then nofkInfo += "k"
+        nofkInfo += "_"
+    End Sub
+
+    'Flexibel-Modus: Menü START.xml mit den aktuellen Pfaden aller installierten Programme neu schreiben
+    Sub Einstellungen()
+        Dim mMenue = <menu><panel><title><%= "Informatikstick  " & mStartVersion.Trim & "  IP: " & mMeineIP %></title></panel></menu>
+        For Each mOrdnername As String In My.Computer.FileSystem.GetDirectories(mInstalVerzeichnisBackSlash & "Programme")
+            mFileName = mOrdnername & "\installiert.txt"
+            If IO.File.Exists(mFileName) Then
+                Dim mFelder() As String = IO.File.ReadAllLines(mFileName)(0).Split(New String() {"**"}, StringSplitOptions.None)
+                Dim mRubrik = mMenue.Elements("group").FirstOrDefault(Function(g) g.@name = mFelder(0))
+                If mRubrik Is Nothing Then mRubrik = <group name=<%= mFelder(0) %>/> : mMenue.Add(mRubrik)
+                mRubrik.Add(<entry name=<%= mFelder(2) %> path=<%= mInstalVerzeichnisBackSlash & "Programme\" & mFelder(5) %> icon=<%= mFelder(1) %>/>)
+            End If
+        Next
+        mMenue.Save(mInstalVerzeichnisBackSlash & "Programme\PStart\START.xml")
+    End Sub
+
     Public Function TestWebConnection() As Integer
         Try
             If mUpdateControlURL = "https://www.schule-bw.de/faecher-und-schularten/mathematisch-naturwissenschaftliche-faecher/informatik/tools/digitale-schultaschen/s2020" Then
                 My.Computer.Network.Ping("www.schule-bw.de")
             Else
-                My.Computer.Network.Ping(mUpdateControlURL)
+                My.Computer.Network.Ping(New Uri(mUpdateControlURL))
             End If
             TestWebConnection = 1
         Catch ex As Exception

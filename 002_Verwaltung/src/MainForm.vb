@@ -90,8 +90,10 @@ Partial Class MainForm
         mAutoUpdate = False
 
         mUpdateControlURL = "https://www.bildungsserver.example/informatik/s2020"
+        mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\UpdateControlURL.txt"
+        If File.Exists(mFileName) Then mUpdateControlURL = File.ReadAllText(mFileName).Trim
 
-        mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\Startversion.txt"
+        mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
         If File.Exists(mFileName) = True Then
             mStartVersion = IO.File.ReadAllText(mFileName)
             mStartVersion = mStartVersion.Trim
@@ -978,12 +980,12 @@ Partial Class MainForm
 						mDownloadVersionListe(mZaehler) = mVersion 
 						mDownloadProgrammnameListe(mZaehler) = mProgrammname
 						mDownloadRubrikListe(mZaehler) = mRubrik
-						mDownloadURLListe(mZaehler) = "https://www.bildungsserver.example/informatik/s2020/" & mProgrammZipDatei
+						mDownloadURLListe(mZaehler) = mUpdateControlURL & "/" & mProgrammZipDatei
 						
 						'Unterverzeichnis für Tests
 						mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\Test.txt"
 						If File.Exists(mFileName) Then
-							mDownloadURLListe(mZaehler) = "https://www.bildungsserver.example/informatik/s2020/test/" & mProgrammZipDatei
+							mDownloadURLListe(mZaehler) = mUpdateControlURL & "/test/" & mProgrammZipDatei
 						End If
 						Eintrag.Checked = False
 					End If
@@ -1060,7 +1062,7 @@ Partial Class MainForm
 			If File.Exists(mFileName) = True Then
 				Dim myProcess As Process = New Process()
 				myProcess.StartInfo.FileName = mInstalVerzeichnisBackSlash & "Programme\7-Zip\7z.exe"
-				myProcess.StartInfo.Arguments = "x -aoa -y  " & Chr(34) & mInstalVerzeichnisBackSlash & "Download\" & mDownloadDateiListe(mDownloadzaehler) & Chr(34) & " -o" & mInstalVerzeichnisBackSlash & "Programme\"
+				myProcess.StartInfo.Arguments = "x -aoa -y  " & Chr(34) & mInstalVerzeichnisBackSlash & "Download\" & mDownloadDateiListe(mDownloadzaehler) & Chr(34) & " -o" & Chr(34) & mInstalVerzeichnisBackSlash & "Programme" & Chr(34)
 				'normal, minimiert, maximiert, versteckt
 				myProcess.StartInfo.WindowStyle = ProcessWindowStyle.Minimized
 				myProcess.Start()
@@ -1191,7 +1193,7 @@ Partial Class MainForm
 
 	Function TestWebConnection()
 		Try
-			My.Computer.Network.Ping("www.bildungsserver.example")
+			My.Computer.Network.Ping(New Uri(mUpdateControlURL))
 		Catch ex As Exception
 			Return 0
 		End Try
@@ -1257,7 +1259,7 @@ Partial Class MainForm
 			btVerwaltungsUpdate.Enabled = False
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
 			Dim mDateiname = New System.IO.StreamWriter(mFileName)
-			mDateiname.WriteLine(nofkfinfo & mStartUpdate.Trim)
+			mDateiname.WriteLine(nofkfinfo & mStartVersion.Trim)
 			mDateiname.Close()
 		Else
 			mAutoUpdate = False
@@ -1266,7 +1268,7 @@ Partial Class MainForm
 			If btStartUpdate.Text <> "Die akuellste Start Vers. ist schon installiert" And btStartUpdate.Text <> "" Then btStartUpdate.Enabled = True
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
 			Dim mDateiname = New System.IO.StreamWriter(mFileName)
-			mDateiname.WriteLine(nofkfinfo & mStartUpdate.Trim)
+			mDateiname.WriteLine(nofkfinfo & mStartVersion.Trim)
 			mDateiname.Close()
 		End If
 	End Sub
