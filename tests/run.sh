@@ -14,6 +14,7 @@ if [ -z "$DISPLAY" ]; then
   export DISPLAY=:$((90 + RANDOM % 100))
   Xvfb "$DISPLAY" -screen 0 1600x1000x24 > /dev/null 2>&1 &
   pids="$pids $!"
+  for i in $(seq 50); do xdotool getdisplaygeometry > /dev/null 2>&1 && break; sleep 0.2; done
 fi
 trap 'kill $pids; rm -rf "$work"' EXIT
 for i in $(seq 50); do curl -sf "http://127.0.0.1:$port/installupdate.txt" > /dev/null && break; sleep 0.2; done

@@ -82,7 +82,7 @@ Partial Public Class MainForm
             mDownloadURLListe(i) = mUpdateControlURL & "/" & mDownloadDateiListe(i)
         Next
 
-        If mOnline And TestWebConnection() = 1 Then
+        If mOnline AndAlso TestWebConnection() = 1 Then
             mStartDownload = -1
             StartNextDownload()
         Else

@@ -10,6 +10,7 @@ Public Class MenueForm
 		Controls.Add(mListe)
 		Dim mMenue = XElement.Load(IO.Path.Combine(Application.StartupPath, mName & ".xml"))
 		Text = mMenue.<panel>.<title>.Value
+		Controls.Add(New Label With {.Text = Text, .Dock = DockStyle.Top})
 		For Each mEintrag In mMenue.Descendants("entry")
 			mListe.Items.Add(mEintrag.Parent.@name & ": " & mEintrag.@name & "   " & mEintrag.@path & "   (Icon " & mEintrag.@icon & ")")
 		Next
