@@ -75,7 +75,7 @@ Module Runner
 			GetType(Runner).Assembly.GetTypes().SelectMany(Function(t) t.GetMethods()).First(Function(m) m.Name = Name).Invoke(Nothing, Nothing)
 			Console.WriteLine("FERTIG")
 		Catch ex As TargetInvocationException
-			Console.WriteLine("FEHLER " & ex.InnerException.Message & " " & ex.InnerException.StackTrace.Split(vbLf(0)).FirstOrDefault(Function(z) z.Contains("Tests"))) : If Environment.GetEnvironmentVariable("STICK_DEBUG") <> "" Then Console.WriteLine(ex.InnerException.ToString())
+			Console.WriteLine("FEHLER " & ex.InnerException.Message & " " & ex.InnerException.StackTrace.Split(vbLf(0)).FirstOrDefault(Function(z) z.Contains("Tests")))
 		End Try
 		Console.Out.Flush()
 		Environment.Exit(0)
