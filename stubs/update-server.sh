@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # Stand-in for the update server: fills DIR with what the programs fetch (the update versions, the list
 # of downloadable programs, one zip per listed program but XamppTest.zip, allgemein.zip, verwaltung.zip
-# with the built Verwaltung.exe, start.zip with the built Start.exe as Programme/Start.exe) and serves DIR
+# with the built Verwaltung.exe, start.zip with the built Start.exe at its top) and serves DIR
 # over HTTP on 127.0.0.1:PORT with Python's http.server. With STICK, it points that stick at this server
 # (Programme\PStart\Settings\UpdateControlURL.txt). Run `bash stick.sh layout` first: it builds the programs.
 #   bash stubs/update-server.sh DIR PORT [STICK]
@@ -28,7 +28,7 @@ for folder in ('BlueJ', 'Java', 'NotepadPP'):
     pack(folder + '.zip', {folder + '/' + folder + '.txt': folder + '\r\n', folder + '/' + folder + '.ico': ico})
 pack('allgemein.zip', {'Hilfe_und_Dokumentation/Hinweise.txt': 'Hinweise zum Informatikstick\r\n'})
 pack('verwaltung.zip', {'Verwaltung.exe': open(repo + '/002_Verwaltung/src/bin/Release/net48/Verwaltung.exe', 'rb').read()})
-pack('start.zip', {'Programme/Start.exe': open(repo + '/001_Start/src/bin/Release/net48/Start.exe', 'rb').read()})
+pack('start.zip', {'Start.exe': open(repo + '/001_Start/src/bin/Release/net48/Start.exe', 'rb').read()})
 PY
 [ -z "$3" ] || printf 'http://127.0.0.1:%s\r\n' "$2" > "$3/Programme/PStart/Settings/UpdateControlURL.txt"
 exec python3 -m http.server "$2" --bind 127.0.0.1

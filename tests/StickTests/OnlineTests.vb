@@ -8,10 +8,16 @@ Public Module OnlineTests
 		WartenBis(Function() Ctl(Of Button)("btVerwaltungsUpdate").Text <> "", "the answer of the server")
 	End Sub
 
+	'start.zip replaces the root Start.exe at once; no Programme/Start.exe waits for the closing
+	Sub WartenAufStartExe()
+		WartenBis(Function() File.ReadAllText(Stick & "Start.exe").StartsWith("MZ") And Not File.Exists(Stick & "Download/start.zip"), "start.zip unpacked into the root")
+		Pruefe(Not File.Exists(Stick & "Programme/Start.exe"), "no Programme/Start.exe")
+	End Sub
+
 	Public Sub Test_Online_Automatisch()
 		File.WriteAllText(Stick & "Start.exe", "alte Start.exe")
 		OeffnenOnline()
-		WartenBis(Function() File.Exists(Stick & "Programme/Start.exe") And Not File.Exists(Stick & "Download/start.zip"), "start.zip unpacked")
+		WartenAufStartExe()
 		Gleich("Verbindungsstatus: Verbunden", Ctl(Of Label)("lblVerbindung").Text, "connection")
 		Pruefe(Ctl(Of Label)("lblNeu").Visible, "Neu shown")
 		Gleich("20261201", Einstellung("LetzteAkualisierungInstallierbareProgramme.txt"), "date of the list")
@@ -23,9 +29,6 @@ Public Module OnlineTests
 		Gleich("Start Vers. 1.1 installieren|Verwaltung Vers. 1.1 installieren", Ctl(Of Button)("btStartUpdate").Text & "|" & Ctl(Of Button)("btVerwaltungsUpdate").Text, "update buttons")
 		Gleich("_1.1", Einstellung("StartVersion.txt"), "new Start version recorded")
 		WartenAufMeldung("Es wurde die neue Version 1.1 des Programms Start.exe installiert")
-		CType(Fenster, Form).Close()
-		Pumpen(300)
-		Pruefe(File.ReadAllText(Stick & "Start.exe").StartsWith("MZ") And Not File.Exists(Stick & "Programme/Start.exe"), "Start.exe replaced on closing")
 	End Sub
 
 	Public Sub Test_Online_Installieren()
@@ -61,11 +64,12 @@ Public Module OnlineTests
 
 	Public Sub Test_Online_StartUpdate()
 		Schreibe("Programme/PStart/Settings/StartVersion.txt", "n_1.0")
+		File.WriteAllText(Stick & "Start.exe", "alte Start.exe")
 		OeffnenOnline()
 		Gleich("Start Vers. 1.1 installieren", Ctl(Of Button)("btStartUpdate").Text, "offered")
-		Pruefe(Not File.Exists(Stick & "Programme/Start.exe"), "not fetched without automatic update")
+		Pruefe(File.ReadAllText(Stick & "Start.exe") = "alte Start.exe", "not fetched without automatic update")
 		Klicken("btStartUpdate")
-		WartenBis(Function() File.Exists(Stick & "Programme/Start.exe") And Not File.Exists(Stick & "Download/start.zip"), "start.zip unpacked")
+		WartenAufStartExe()
 		Gleich("n_1.1", Einstellung("StartVersion.txt"), "new version recorded")
 		Gleich("Die akuellste Start Vers. ist schon installiert", Ctl(Of Button)("btStartUpdate").Text, "button")
 	End Sub

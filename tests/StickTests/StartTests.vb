@@ -23,9 +23,10 @@ Public Module StartTests
 	Public Sub Test_Start_OfflineFix()
 		Schreibe("Programme/PStart/Settings/StartVersion.txt", "of_1.0")
 		Installiert("BlueJ", "Programmierung", "BlueJ", "20240101101010")
+		Dim mMenue As String = File.ReadAllText(Stick & "Programme/PStart/START.xml")
 		StarteStart()
 		Pruefe(Befehlszeile(Einstellung("StartProzessID.txt")).EndsWith("Programme\PStart\Start.exe START "), "launcher started with START, its id saved")
-		Pruefe(Not File.Exists(Stick & "Programme/PStart/START.xml"), "fix mode writes no menu")
+		Gleich(mMenue, File.ReadAllText(Stick & "Programme/PStart/START.xml"), "fix mode leaves the shipped menu")
 		Gleich("of_1.0", Einstellung("StartVersion.txt"), "settings kept")
 	End Sub
 
@@ -47,13 +48,14 @@ Public Module StartTests
 		Schreibe("Programme/PStart/Settings/StartVersion.txt", "o_1.0")
 		Schreibe("Programme/PStart/Settings/StartEigen.txt", "")
 		Schreibe("Programme/PStart/StartEigen.xml", "<menu><panel><entry name=""Eigen""/><title>alt</title></panel><group name=""X""/></menu>")
+		Dim mMenue As String = File.ReadAllText(Stick & "Programme/PStart/START.xml")
 		StarteStart()
 		StarteStart()
 		Dim mText As String = File.ReadAllText(Stick & "Programme/PStart/StartEigen.xml")
 		Pruefe(mText.StartsWith("<menu><panel><entry name=""Eigen""/><title>Informatikstick  1.0  IP: ") And mText.EndsWith("   Eigenes Men&#xFC;</title></panel><group name=""X""/></menu>"), "title of the own menu: " & mText)
 		Gleich(1, mText.Split(New String() {"Eigenes Men"}, StringSplitOptions.None).Length - 1, "marked once")
 		Pruefe(Befehlszeile(Einstellung("StartProzessID.txt")).EndsWith("Start.exe StartEigen "), "launcher started with StartEigen")
-		Pruefe(Not File.Exists(Stick & "Programme/PStart/START.xml"), "no START.xml")
+		Gleich(mMenue, File.ReadAllText(Stick & "Programme/PStart/START.xml"), "START.xml unchanged")
 	End Sub
 
 	Public Sub Test_Start_Online()
@@ -64,6 +66,7 @@ Public Module StartTests
 		Gleich("_1.1", Einstellung("VerwaltungVersion.txt"), "Verwaltung version")
 		Pruefe(Directory.GetDirectories("/proc").Any(Function(d) File.Exists(d & "/cmdline") AndAlso Befehlszeile(Path.GetFileName(d)).Contains(Stick & "Programme\PStart\Verwaltung.exe")), "Verwaltung.exe started")
 		WartenAufMeldung("Es wurden neue Dateien dem Informatikstick hinzugefügt Es wurde die neue Version 1.1 des Programms Verwaltung.exe installiert Es sind neue Programme bzw. Updates installierbar.")
+		WartenAufMeldung("Es wurde die neue Version 1.1 des Programms Start.exe installiert")
 		Pruefe(Directory.GetFiles(Stick & "Download").Length = 0, "Download emptied")
 	End Sub
 
