@@ -263,7 +263,7 @@ Partial Public Class MainForm
                     If (mMessagetext.Length > 0) Then
                         mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, 1, False, -1).ToString()
                         Try
-                            AppActivate(mEreignisanzeigeProzessID)
+                            AppActivate(CInt(mEreignisanzeigeProzessID))
                         Catch ex As Exception
                         End Try
                     End If
@@ -300,7 +300,7 @@ Partial Public Class MainForm
             If (mMessagetext.Length > 0) Then
                 mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, 1, False, -1).ToString()
                 Try
-                    AppActivate(mEreignisanzeigeProzessID)
+                    AppActivate(CInt(mEreignisanzeigeProzessID))
                 Catch ex As Exception
                 End Try
             End If
@@ -315,7 +315,7 @@ Partial Public Class MainForm
             If (mMessagetext.Length > 0) Then
                 mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, 1, False, -1).ToString()
                 Try
-                    AppActivate(mEreignisanzeigeProzessID)
+                    AppActivate(CInt(mEreignisanzeigeProzessID))
                 Catch ex As Exception
                 End Try
             End If
@@ -329,7 +329,7 @@ Partial Public Class MainForm
 
         mStartProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Start.exe START", AppWinStyle.MinimizedFocus, False, -1).ToString()
         Try
-            AppActivate(mStartProzessID)
+            AppActivate(CInt(mStartProzessID))
         Catch ex As Exception
         End Try
 
@@ -367,9 +367,9 @@ Partial Public Class MainForm
     Public Function TestWebConnection() As Integer
         Try
             If mUpdateControlURL = "https://www.schule-bw.de/faecher-und-schularten/mathematisch-naturwissenschaftliche-faecher/informatik/tools/digitale-schultaschen/s2020" Then
-                My.Computer.Network.Ping("www.schule-bw.de")
+                If Not My.Computer.Network.Ping("www.schule-bw.de") Then Return 0
             Else
-                My.Computer.Network.Ping(New Uri(mUpdateControlURL))
+                If Not My.Computer.Network.Ping(New Uri(mUpdateControlURL)) Then Return 0
             End If
             TestWebConnection = 1
         Catch ex As Exception

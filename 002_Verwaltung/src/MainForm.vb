@@ -388,9 +388,9 @@ Partial Class MainForm
 	
 	Function CorrectMailSyntax(strText As String) As String
 	  strText = Replace(strText, "%", "%25")
-	  strText = Replace(strText, vbCr, "%0A")
-	  strText = Replace(strText, vbLf, "%0A")
 	  strText = Replace(strText, vbCrLf, "%0A")
+	  strText = Replace(strText, vbLf, "%0A")
+	  strText = Replace(strText, vbCr, "%0A")
 	  strText = Replace(strText, " ", "%20")
 	  strText = Replace(strText, "!", "%21")
 	  strText = Replace(strText, "#", "%23")
@@ -475,6 +475,7 @@ Partial Class MainForm
 			'Keine Verbindung: Liste ohne neue Einträge anzeigen
 			lblVerbindung.Text = "Verbindungsstatus: Getrennt"
 			btDownloadInstal.Enabled = False
+			btStartUpdate.Enabled = False
 			Call InstallierbareProgrammeAnzeigen()
 		End If
 		Call InstallierteProgrammeAnzeigen()
@@ -619,7 +620,7 @@ Partial Class MainForm
                 mMessageText = "Es wurde die neue Version " & mStartUpdate & " des Programms Start.exe installiert"
                 If mMessageText.Length > 0 Then
                     mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash & "Programme\PStart\Ereignisanzeige.exe " & mMessageText, AppWinStyle.NormalFocus)
-                    Try : AppActivate(mEreignisanzeigeProzessID)
+                    Try : AppActivate(CInt(mEreignisanzeigeProzessID))
                     Catch ex As Exception
                     End Try
                 End If
@@ -1021,6 +1022,7 @@ Partial Class MainForm
 			btDownloadInstal.Enabled = True
 			btMarkierteProgrammeEntfernen.Enabled = True
 			lblDateienAnzahl.Visible = False
+			InstallierbareProgrammeAnzeigen()
 		Else
 			Dim meinInstallationsDownloadClient As WebClient = New WebClient
 			meinInstallationsDownloadClient.UseDefaultCredentials = True
@@ -1056,7 +1058,7 @@ Partial Class MainForm
 
 	Sub meinInstallationsDownloadClient_DownloadCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs)
 
-		If mGesamtbyteszumHerunterladen > 0 Then
+		If e.Error Is Nothing Then
 			lblDownloadInfo.Text = mDownloadDateiListe(mDownloadzaehler) & " Entpacken und Installieren"
 			mFileName = mInstalVerzeichnisBackSlash & "Download\" & mDownloadDateiListe(mDownloadzaehler)
 			If File.Exists(mFileName) = True Then
@@ -1070,7 +1072,7 @@ Partial Class MainForm
 
 				If myProcess.HasExited Then
 					mFileName = mInstalVerzeichnisBackSlash & "Programme\" & mDownloadProgrammordnerListe(mDownloadzaehler) & "\installiert.txt"
-					File.WriteAllText(mFileName, mDownloadRubrikListe(mDownloadzaehler) & "**" & mDownloadIconnummerListe(mDownloadzaehler) & "**" & mDownloadProgrammnameListe(mDownloadzaehler) & "**" & mDownloadVersionListe(mDownloadzaehler) & "**" & DateTime.Now.ToString("yyyyMMddhhmmss") & "**" & mDownloadProgrammordnerListe(mDownloadzaehler) & "******")
+					File.WriteAllText(mFileName, mDownloadRubrikListe(mDownloadzaehler) & "**" & mDownloadIconnummerListe(mDownloadzaehler) & "**" & mDownloadProgrammnameListe(mDownloadzaehler) & "**" & mDownloadVersionListe(mDownloadzaehler) & "**" & DateTime.Now.ToString("yyyyMMddHHmmss") & "**" & mDownloadProgrammordnerListe(mDownloadzaehler) & "******")
 
 					'Icons kopieren
 					For Each mIcondateiname As String In My.Computer.FileSystem.GetFiles(mInstalVerzeichnisBackSlash & "Programme\" & mDownloadProgrammordnerListe(mDownloadzaehler), FileIO.SearchOption.SearchTopLevelOnly, "*.ico")
@@ -1158,8 +1160,8 @@ Partial Class MainForm
 		If meinFolderBrowserDialog.ShowDialog = _
 			Windows.Forms.DialogResult.OK Then
 			mEntscheidung = DialogResult.No
-			If System.IO.Directory.Exists(meinFolderBrowserDialog.SelectedPath & "EigeneDateien") Then
-				mEntscheidung = clsTopMostMessageBox.Show("Das Verzeichnis " & meinFolderBrowserDialog.SelectedPath & "EigeneDateien existiert schon. " & vbLf & "Soll es überschrieben werden?", "Hinweis", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+			If System.IO.Directory.Exists(meinFolderBrowserDialog.SelectedPath & "\EigeneDateien") Then
+				mEntscheidung = clsTopMostMessageBox.Show("Das Verzeichnis " & meinFolderBrowserDialog.SelectedPath & "\EigeneDateien existiert schon. " & vbLf & "Soll es überschrieben werden?", "Hinweis", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 			Else
 				mEntscheidung = DialogResult.Yes
 			End If
@@ -1183,17 +1185,18 @@ Partial Class MainForm
 				mEigeneDateienVerzeichnis = mEigeneDateienZielpfad
 			End If
 			If mEntscheidung = DialogResult.No Then
-				lblPfadEigeneDateien.Text = meinFolderBrowserDialog.SelectedPath & "EigeneDateien"
+				lblPfadEigeneDateien.Text = meinFolderBrowserDialog.SelectedPath & "\EigeneDateien"
 				mEigeneDateienZielpfad = lblPfadEigeneDateien.Text
 				File.WriteAllText(mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\aktuellesEigeneDateienVerzeichnis.txt", lblPfadEigeneDateien.Text)
 				mEigeneDateienVerzeichnis = mEigeneDateienZielpfad
 			End If
+			mEigeneDateienQuellpfad = mEigeneDateienVerzeichnis
 		End If
 	End Sub
 
 	Function TestWebConnection()
 		Try
-			My.Computer.Network.Ping(New Uri(mUpdateControlURL))
+			If Not My.Computer.Network.Ping(New Uri(mUpdateControlURL)) Then Return 0
 		Catch ex As Exception
 			Return 0
 		End Try

@@ -35,31 +35,37 @@ Public Module OnlineTests
 		Schreibe("Programme/PStart/Settings/StartVersion.txt", "nf_1.0")
 		OeffnenOnline()
 		Dim mListe = Ctl(Of ListView)("lvDownloadAngebot")
-		mListe.Items(0).Checked = True
-		Klicken("btDownloadInstal")
-		Pruefe(mListe.Items(1).Checked And Meldungen.Count = 2 AndAlso Meldungen(1).Contains("Das Programm BlueJ setzt voraus, dass Java mit installiert ist!"), "dependency selected: " & String.Join("|", Meldungen))
-		Pruefe(Meldungen(0).StartsWith("Fix-Modus ist eingestellt"), "fix mode reminder")
-		Pruefe(Not Directory.Exists(Stick & "Programme/BlueJ"), "nothing installed yet")
-		Klicken("btDownloadInstal")
-		WartenBis(Function() Ctl(Of ListView)("lvInstalliert").Items.Count = 2 And Ctl(Of Button)("btDownloadInstal").Enabled, "two programs installed")
-		Gleich("Java,BlueJ", Namen(Ctl(Of ListView)("lvInstalliert")), "installed list")
-		Pruefe(File.ReadAllText(Stick & "Programme/BlueJ/installiert.txt").StartsWith("Programmierung**3**BlueJ**5.4.1**"), "installiert.txt")
-		Pruefe(File.Exists(Stick & "Programme/Java/Java.txt") And File.Exists(Stick & "Icon/BlueJ.ico") And File.Exists(Stick & "Icon/Java.ico"), "unpacked, icons copied")
-		Pruefe(Directory.GetFiles(Stick & "Download").Length = 0, "Download emptied")
 		mListe.Items(2).Checked = True
 		mListe.Items(3).Checked = True
 		Klicken("btDownloadInstal")
 		WartenBis(Function() Meldungen.Any(Function(m) m = "Downloadfehler: XamppTest.zip konnte nicht heruntergeladen werden"), "the download error")
-		WartenBis(Function() File.Exists(Stick & "Programme/NotepadPP/installiert.txt"), "the other program installed")
+		WartenBis(Function() File.Exists(Stick & "Programme/NotepadPP/installiert.txt") And Ctl(Of Button)("btDownloadInstal").Enabled, "the other program installed")
+		'a second batch in the same session: the dependency is still found in its own row
+		mListe.Items(0).Checked = True
+		Klicken("btDownloadInstal")
+		Pruefe(mListe.Items(1).Checked And Meldungen.Count = 4 AndAlso Meldungen(3).Contains("Das Programm BlueJ setzt voraus, dass Java mit installiert ist!"), "dependency selected: " & String.Join("|", Meldungen))
+		Pruefe(Meldungen(0).StartsWith("Fix-Modus ist eingestellt"), "fix mode reminder")
+		Pruefe(Not Directory.Exists(Stick & "Programme/BlueJ"), "nothing installed yet")
+		Klicken("btDownloadInstal")
+		WartenBis(Function() Ctl(Of ListView)("lvInstalliert").Items.Count = 3 And Ctl(Of Button)("btDownloadInstal").Enabled, "BlueJ and Java installed")
+		Gleich("BlueJ,Java,Notepad++", String.Join(",", Namen(Ctl(Of ListView)("lvInstalliert")).Split(","c).OrderBy(Function(n) n)), "installed list")
+		Pruefe(File.ReadAllText(Stick & "Programme/BlueJ/installiert.txt").StartsWith("Programmierung**3**BlueJ**5.4.1**"), "installiert.txt")
+		Pruefe(File.Exists(Stick & "Programme/Java/Java.txt") And File.Exists(Stick & "Icon/BlueJ.ico") And File.Exists(Stick & "Icon/Java.ico"), "unpacked, icons copied")
+		Pruefe(Directory.GetFiles(Stick & "Download").Length = 0, "Download emptied")
 	End Sub
 
-	'the connection is lost after the window has opened: the server's host no longer answers
+	'the connection is lost after the window has opened: the server's name is gone, or its host (an address
+	'of the documentation range, RFC 5737) no longer answers the ping
 	Public Sub Test_Online_KeineVerbindung()
 		OeffnenOnline()
-		Fenster.GetType().GetField("mUpdateControlURL", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Fenster, "http://host.invalid")
-		Klicken("btDownloadInstal")
-		Gleich("Verbindungsstatus: Getrennt", Ctl(Of Label)("lblVerbindung").Text, "connection")
-		Gleich("Vorgang abgebrochen: Aktuell besteht keine Verbindung zum Downloadserver", Meldungen.Single(), "message")
+		For Each mURL In {"http://host.invalid", "http://198.51.100.1"}
+			Fenster.GetType().GetField("mUpdateControlURL", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Fenster, mURL)
+			Klicken("btDownloadInstal")
+			Gleich("Verbindungsstatus: Getrennt", Ctl(Of Label)("lblVerbindung").Text, "connection to " & mURL)
+			Gleich("Vorgang abgebrochen: Aktuell besteht keine Verbindung zum Downloadserver", Meldungen.Last(), "message")
+			Ctl(Of Label)("lblVerbindung").Text = ""
+		Next
+		Gleich(2, Meldungen.Count, "messages")
 	End Sub
 
 	Public Sub Test_Online_StartUpdate()
@@ -68,6 +74,9 @@ Public Module OnlineTests
 		OeffnenOnline()
 		Gleich("Start Vers. 1.1 installieren", Ctl(Of Button)("btStartUpdate").Text, "offered")
 		Pruefe(File.ReadAllText(Stick & "Start.exe") = "alte Start.exe", "not fetched without automatic update")
+		Ankreuzen("chkAutoUpdate")
+		Ankreuzen("chkAutoUpdate")
+		Gleich("n_1.0", Einstellung("StartVersion.txt"), "toggling records the installed version, not the offered one")
 		Klicken("btStartUpdate")
 		WartenAufStartExe()
 		Gleich("n_1.1", Einstellung("StartVersion.txt"), "new version recorded")

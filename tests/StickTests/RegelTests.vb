@@ -1,4 +1,4 @@
-'The rules the jobs rest on: the ** fields of a program line and the order of ColumnSorter.
+'The rules the jobs rest on: the ** fields of a program line, Start.exe's connection check and the order of ColumnSorter.
 
 Public Module RegelTests
 
@@ -14,6 +14,16 @@ Public Module RegelTests
 		Gleich("001;R;3;N;1;20240101;O;O.zip;/Java/JDK/;Java;JDK;;;;", Zerlegt("001**R**3**N**1**20240101**O**O.zip**/Java/JDK/**"), "one of two folders")
 		Gleich("001;R;3;N;1;20240101;O;O.zip;|A|B|C|;;;A;B;C;", Zerlegt("001**R**3**N**1**20240101**O**O.zip**|A|B|C|**"), "several folders")
 		Gleich("000;R;5;N;1.0;20240101101010;O;;;;;;;;", Zerlegt("000**R**5**N**1.0**20240101101010**O******"), "an installiert.txt line")
+	End Sub
+
+	'Start.exe's connection check: a host that does not answer the ping (RFC 5737 documentation address) is no connection
+	Public Sub Test_Regel_Verbindung()
+		Dim mStart As Object = Activator.CreateInstance(Assembly.LoadFrom(Stick & "Start.exe").GetType("Start.MainForm"))
+		Dim mURL = mStart.GetType().GetField("mUpdateControlURL", BindingFlags.NonPublic Or BindingFlags.Instance)
+		mURL.SetValue(mStart, ServerURL)
+		Gleich(1, mStart.TestWebConnection(), "the update server")
+		mURL.SetValue(mStart, "http://198.51.100.1")
+		Gleich(0, mStart.TestWebConnection(), "a host that does not answer")
 	End Sub
 
 	Public Sub Test_Regel_ColumnSorter()

@@ -158,15 +158,15 @@ Public Module VerwaltungTests
 		Schreibe("EigeneDateien/Unterordner/Datei.txt", "meine Datei")
 		Directory.CreateDirectory(Stick & "Ziel")
 		Oeffnen()
-		Antwort(Stick & "Ziel/")
+		Antwort(Stick & "Ziel")
 		Klicken("btEigeneDateienPfadAendern")
 		Gleich("meine Datei", File.ReadAllText(Stick & "Ziel/EigeneDateien/Unterordner/Datei.txt"), "copied by xcopy")
-		Gleich(Stick & "Ziel/\EigeneDateien", Einstellung("aktuellesEigeneDateienVerzeichnis.txt"), "new path saved")
+		Gleich(Stick & "Ziel\EigeneDateien", Einstellung("aktuellesEigeneDateienVerzeichnis.txt"), "new path saved")
 		Pruefe(Meldungen.Single().Contains("KOPIERT"), "notice")
-		Antwort(Stick & "Ziel/", DialogResult.No)
+		Antwort(Stick & "Ziel", DialogResult.No)
 		Klicken("btEigeneDateienPfadAendern")
-		Pruefe(Meldungen.Last().Contains("existiert schon"), "overwrite question")
-		Gleich(Stick & "Ziel/EigeneDateien", Einstellung("aktuellesEigeneDateienVerzeichnis.txt"), "kept without copy")
+		Pruefe(Meldungen.Last().Contains("Ziel\EigeneDateien existiert schon"), "overwrite question")
+		Gleich(Stick & "Ziel\EigeneDateien", Einstellung("aktuellesEigeneDateienVerzeichnis.txt"), "kept without copy")
 	End Sub
 
 	Public Sub Test_Beenden()
@@ -185,19 +185,21 @@ Public Module VerwaltungTests
 		Schreibe("Programme/PStart/Settings/StartVersion.txt", "n_1.0")
 		File.WriteAllText(Stick & "Programme/Start.exe", "neue Start.exe")
 		Oeffnen()
+		Pruefe(Not Ctl(Of Button)("btStartUpdate").Enabled, "no Start update offered without connection")
 		Klicken("btHotline")
 		Fenster.Close()
 		Pumpen(300)
 		Pruefe(File.ReadAllText(Stick & "Start.exe") <> "neue Start.exe" And File.Exists(Stick & "Programme/Start.exe"), "no swap without automatic update")
 	End Sub
 
-	'offline with automatic update off, the empty Start update button is enabled; a real click on it fails
+	'a line of the list of programs that was cut off: a real click on a column header sorts the list and fails showing it
 	Public Sub Test_Fehlermeldung()
-		Schreibe("Programme/PStart/Settings/StartVersion.txt", "n_1.0")
+		Schreibe("Programme/PStart/Settings/downloadbareprogramme.txt", Liste)
 		Oeffnen()
-		Dim mKnopf = Ctl(Of Button)("btStartUpdate")
-		Dim mMitte = mKnopf.PointToScreen(New Point(mKnopf.Width \ 2, mKnopf.Height \ 2))
-		Process.Start("xdotool", "mousemove " & mMitte.X & " " & mMitte.Y & " click 1")
+		File.AppendAllText(Stick & "Programme/PStart/Settings/downloadbareprogramme.txt", "004**Editoren**21**Vim")
+		Dim mListe = Ctl(Of ListView)("lvDownloadAngebot")
+		Dim mKopf = mListe.PointToScreen(New Point(mListe.Columns(0).Width + 20, 8))
+		Process.Start("xdotool", "mousemove " & mKopf.X & " " & mKopf.Y & " click 1")
 		Application.Run(CType(Fenster, Form))
 	End Sub
 
