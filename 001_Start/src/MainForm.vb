@@ -261,7 +261,7 @@ Partial Public Class MainForm
                     Thread.Sleep(4000)
                     mMessagetext += "Es sind neue Programme bzw. Updates  installierbar. Deshalb wurde die Informatikstickverwaltung gestartet" & vbNewLine & vbNewLine
                     If (mMessagetext.Length > 0) Then
-                        mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, 1, False, -1).ToString()
+                        mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, AppWinStyle.NormalFocus, False, -1).ToString()
                         Try
                             AppActivate(CInt(mEreignisanzeigeProzessID))
                         Catch ex As Exception
@@ -298,7 +298,7 @@ Partial Public Class MainForm
                 End If
             End If
             If (mMessagetext.Length > 0) Then
-                mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, 1, False, -1).ToString()
+                mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, AppWinStyle.NormalFocus, False, -1).ToString()
                 Try
                     AppActivate(CInt(mEreignisanzeigeProzessID))
                 Catch ex As Exception
@@ -313,7 +313,7 @@ Partial Public Class MainForm
             End
         Else
             If (mMessagetext.Length > 0) Then
-                mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, 1, False, -1).ToString()
+                mEreignisanzeigeProzessID = Shell(mInstalVerzeichnisBackSlash + "Programme\PStart\Ereignisanzeige.exe " & mMessagetext, AppWinStyle.NormalFocus, False, -1).ToString()
                 Try
                     AppActivate(CInt(mEreignisanzeigeProzessID))
                 Catch ex As Exception

@@ -822,8 +822,8 @@ Partial Class MainForm
 										">> Hilfe und Dokumentation << dazu sehen?"
 						mMessageText &= vbLf & "Oder brechen Sie die Installation ab."
 						mMehrInfo = clsTopMostMessageBox.Show(mMessageText, "Programm Inkompatibilität", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Exclamation)
-						If mMehrInfo = 6 Then Process.Start(mInstalVerzeichnisBackSlash & "\Hilfe_und_Dokumentation\Xampp-Update.pdf")
-						If mMehrInfo = 2 Or mMehrInfo = 7 Then Eintrag.Checked = False
+						If mMehrInfo = DialogResult.Yes Then Process.Start(mInstalVerzeichnisBackSlash & "\Hilfe_und_Dokumentation\Xampp-Update.pdf")
+						If mMehrInfo = DialogResult.Cancel Or mMehrInfo = DialogResult.No Then Eintrag.Checked = False
 					End If
 				End If
 				'Apache + Tomcat + MySQL
@@ -839,8 +839,8 @@ Partial Class MainForm
 														">> Hilfe und Dokumentation << dazu sehen?"
 						mMessageText &= vbLf & "Oder brechen Sie die Installation ab."
 						mMehrInfo = clsTopMostMessageBox.Show(mMessageText, "Programm Inkompatibilität", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Exclamation)
-						If mMehrInfo = 6 Then Process.Start(mInstalVerzeichnisBackSlash & "\Hilfe_und_Dokumentation\Xampp-Update.pdf")
-						If mMehrInfo = 2 Or mMehrInfo = 7 Then Eintrag.Checked = False
+						If mMehrInfo = DialogResult.Yes Then Process.Start(mInstalVerzeichnisBackSlash & "\Hilfe_und_Dokumentation\Xampp-Update.pdf")
+						If mMehrInfo = DialogResult.Cancel Or mMehrInfo = DialogResult.No Then Eintrag.Checked = False
 					End If
 				End If
 
