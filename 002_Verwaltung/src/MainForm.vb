@@ -105,12 +105,12 @@ Partial Class MainForm
                     mAutoUpdate = False
                 Else : mAutoUpdate = True
                 End If
-                Dim mDateiname = New System.IO.StreamWriter(mFileName)
+                Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
                 If mAutoUpdate = True Then
-                    mDateiname.WriteLine("_" & mStartVersion.Trim)
-                Else : mDateiname.WriteLine("n_" & mStartVersion.Trim)
+                    meinStreamWriter.WriteLine("_" & mStartVersion.Trim)
+                Else : meinStreamWriter.WriteLine("n_" & mStartVersion.Trim)
                 End If
-                mDateiname.Close()
+                meinStreamWriter.Close()
             End If
 
             nofkfinfo = ""
@@ -550,9 +550,9 @@ Partial Class MainForm
                     mNeueProgramme = True
                     lblNeu.Visible = True
                     mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\LetzteAkualisierungInstallierbareProgramme.txt"
-                    Dim mDateiname = New System.IO.StreamWriter(mFileName)
-                    mDateiname.WriteLine(mInstallUpdate.Trim)
-                    mDateiname.Close()
+                    Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+                    meinStreamWriter.WriteLine(mInstallUpdate.Trim)
+                    meinStreamWriter.Close()
                 End If
             End If
             For Each mDownloadDateiname As String In My.Computer.FileSystem.GetFiles(mInstalVerzeichnisBackSlash & "Download")
@@ -570,9 +570,9 @@ Partial Class MainForm
                     mNeueStartEXE = True
                     Call prznofkInfoUpdate()
                     mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
-                    Dim mDateiname = New System.IO.StreamWriter(mFileName)
-                    mDateiname.WriteLine(nofkfinfo & mStartUpdate.Trim)
-                    mDateiname.Close()
+                    Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+                    meinStreamWriter.WriteLine(nofkfinfo & mStartUpdate.Trim)
+                    meinStreamWriter.Close()
                 End If
             End If
             For Each mDownloadDateiname As String In My.Computer.FileSystem.GetFiles(mInstalVerzeichnisBackSlash & "Download")
@@ -1261,18 +1261,18 @@ Partial Class MainForm
 			btStartUpdate.Enabled = False
 			btVerwaltungsUpdate.Enabled = False
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
-			Dim mDateiname = New System.IO.StreamWriter(mFileName)
-			mDateiname.WriteLine(nofkfinfo & mStartVersion.Trim)
-			mDateiname.Close()
+			Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+			meinStreamWriter.WriteLine(nofkfinfo & mStartVersion.Trim)
+			meinStreamWriter.Close()
 		Else
 			mAutoUpdate = False
 			Call prznofkInfoUpdate()
 			If btVerwaltungsUpdate.Text <> "Die akuellste Verwaltung Vers. ist schon installiert" And btVerwaltungsUpdate.Text <> "" Then btVerwaltungsUpdate.Enabled = True
 			If btStartUpdate.Text <> "Die akuellste Start Vers. ist schon installiert" And btStartUpdate.Text <> "" Then btStartUpdate.Enabled = True
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
-			Dim mDateiname = New System.IO.StreamWriter(mFileName)
-			mDateiname.WriteLine(nofkfinfo & mStartVersion.Trim)
-			mDateiname.Close()
+			Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+			meinStreamWriter.WriteLine(nofkfinfo & mStartVersion.Trim)
+			meinStreamWriter.Close()
 		End If
 	End Sub
 	
@@ -1280,9 +1280,9 @@ Partial Class MainForm
 		If mOnline = False Then
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\VerwaltungVersion.txt"
 			If File.Exists(mFileName) Then
-				Dim mDateiname = New System.IO.StreamWriter(mFileName)
-				mDateiname.WriteLine("x_" & mVerwaltungVersion.Trim)
-				mDateiname.Close()
+				Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+				meinStreamWriter.WriteLine("x_" & mVerwaltungVersion.Trim)
+				meinStreamWriter.Close()
 			End If
 
 			clsTopMostMessageBox.Show("Beim nächste Start der Start.exe wird die neue Version " & mVerwaltungUpdate & " des Programms Verwaltung.exe installiert." + vbLf + vbLf + "Deshalb wird bis nach dem nächsten Start auf " + vbLf + ">> Start im Online-Modus << umgestellt !", "Update ist vorbereitet", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -1290,9 +1290,9 @@ Partial Class MainForm
 			mOnline = True
 			Call prznofkInfoUpdate()
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
-			Dim mDateiname2 = New System.IO.StreamWriter(mFileName)
-			mDateiname2.WriteLine(nofkfinfo & mStartVersion.Trim)
-			mDateiname2.Close()
+			Dim meinStreamWriter2 = New System.IO.StreamWriter(mFileName)
+			meinStreamWriter2.WriteLine(nofkfinfo & mStartVersion.Trim)
+			meinStreamWriter2.Close()
 		Else : clsTopMostMessageBox.Show("Beim nächste Start der Start.exe wird die neue Version " & mVerwaltungUpdate & " des Programms Verwaltung.exe installiert.", "Update ist vorbereitet", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 		End If
 		btVerwaltungsUpdate.Enabled = False
@@ -1311,9 +1311,9 @@ Partial Class MainForm
 		meinClientStart.Headers.Add("Cookie", "__test=COOKIE_PLACEHOLDER")
 		meinClientStart.DownloadFileAsync(New Uri(mAutomatischerDownloadURLListe(mStartDownload)), String.Concat(mInstalVerzeichnisBackSlash, "\Download\", mAutomatischerDownloadDateiListe(mStartDownload)))
 		Call prznofkInfoUpdate()
-		Dim mDateiname = New System.IO.StreamWriter(mFileName)
-		mDateiname.WriteLine(nofkfinfo & mStartUpdate.Trim)
-		mDateiname.Close()
+		Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+		meinStreamWriter.WriteLine(nofkfinfo & mStartUpdate.Trim)
+		meinStreamWriter.Close()
 		btStartUpdate.Enabled = False
 		btStartUpdate.Text = "Die akuellste Start Vers. ist schon installiert"
 	End Sub
@@ -1327,17 +1327,17 @@ Partial Class MainForm
 			mOnline = True
 			Call prznofkInfoUpdate()
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
-			Dim mDateiname = New System.IO.StreamWriter(mFileName)
-			mDateiname.WriteLine(nofkfinfo & mStartVersion.Trim)
-			mDateiname.Close()
+			Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+			meinStreamWriter.WriteLine(nofkfinfo & mStartVersion.Trim)
+			meinStreamWriter.Close()
 	
 			clsTopMostMessageBox.Show("Wenn Sie den Info-Stick im >> Online-Modus << starten," & vbLf & "wird eine Verbindung zum Landesbildungsserver hergestellt" & vbLf & "um zu prüfen, ob neue Updates der Start.exe und der Verwaltung.exe verfügbar sind." & vbLf & "Gibt es Updates, so wird dies angezeigt. Ob diese" & vbLf & "automatisch heruntergeladen und installiert werden" & vbLf & "hängt vom Schalter >> immer automatisch installieren << ab." & vbLf & "Allgemeine Dateien und die Liste der downloadbaren" & vbLf & "Programme werden auf jeden Fall heruntergeladen" & vbLf & "und gespeichert." & vbLf & vbLf & "Vorteil: Sie halten ihren Info-Stick immer auf den aktuellen Stand." & vbLf & vbLf & "Nachteil: Der Download verzögert den Start bis zur Anzeige des Menüs ein wenig.", "Was bedeutet >>Start im Online Modus << ?", MessageBoxButtons.OK, MessageBoxIcon.Information)
 		Else : mOnline = False
 			Call prznofkInfoUpdate()
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
-			Dim mDateiname = New System.IO.StreamWriter(mFileName)
-			mDateiname.WriteLine(nofkfinfo & mStartVersion.Trim)
-			mDateiname.Close()
+			Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+			meinStreamWriter.WriteLine(nofkfinfo & mStartVersion.Trim)
+			meinStreamWriter.Close()
 			clsTopMostMessageBox.Show("Wenn Sie den Info-Stick im >> Offline-Modus << starten," & vbLf & "wird keine Verbindung zum Landesbildungsserver hergestellt" & vbLf & "um zu prüfen, ob neue Updatesder Start.exe und der" & vbLf & "Verwaltung.exe verfügbar sind und auch keine" & vbLf & "Allgemeine Dateien und keine Liste der downloadbaren Programme aktualisiert." & vbLf & vbLf & "Vorteil: Der Start bis zur Anzeige des Menüs dauert nur sehr kurz." & vbLf & vbLf & "Nachteil: Sie halten ihren Info-Stick nicht immer auf den aktuellen Stand.", "Was bedeutet >>Start im Offline Modus << ?", MessageBoxButtons.OK, MessageBoxIcon.Information)
 		End If
 	End Sub
@@ -1347,16 +1347,16 @@ Partial Class MainForm
 			mFlexibel = True
 			Call prznofkInfoUpdate()
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
-			Dim mDateiname = New System.IO.StreamWriter(mFileName)
-			mDateiname.WriteLine(nofkfinfo & mStartVersion.Trim)
-			mDateiname.Close()
+			Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+			meinStreamWriter.WriteLine(nofkfinfo & mStartVersion.Trim)
+			meinStreamWriter.Close()
 			clsTopMostMessageBox.Show("Wenn Sie den Info-Stick im >> Flexibel-Modus << starten," & vbLf & "werden bei jedem Start die aktuellen Pfadeinstellungen" & vbLf & "in viele verschiedene Dateien und auch die" & vbLf & "Menügestaltung gespeichert. Das ist vor allem" & vbLf & "dann erforderlich, wenn Sie den Info-Stick von einem" & vbLf & "mobilen Datenträger (USB-Stick oder externe Festplatte) aus" & vbLf & "auf unterschiedlichen Rechnern starten wollen." & vbLf & vbLf & "Betreiben Sie den USB-Stick jedoch stets von einer" & vbLf & "eingebauten Festplatte aus, so reicht es, wenn Sie" & vbLf & "diese Pfadeinstellungen einmal nach der Installation des" & vbLf & "Sticks und auch nach jeder weiteren Installation von" & vbLf & "downloadbaren Programmen durchführen." & vbLf & vbLf & "Vorteil: Die Softwarepfade und das angezeigte Menü sind immer auf dem aktuellen Stand." & vbLf & vbLf & "Nachteil: Der Start bis zur Anzeige des Menüs wird verzögert." & vbLf & "Je mehr Software Sie heruntergeladen und installiert haben, desto länger dauert der Start.", "Was bedeutet >>Start im Flexibel Modus << ?", MessageBoxButtons.OK, MessageBoxIcon.Information)
 		Else : mFlexibel = False
 			Call prznofkInfoUpdate()
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
-			Dim mDateiname = New System.IO.StreamWriter(mFileName)
-			mDateiname.WriteLine(nofkfinfo & mStartVersion.Trim)
-			mDateiname.Close()
+			Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+			meinStreamWriter.WriteLine(nofkfinfo & mStartVersion.Trim)
+			meinStreamWriter.Close()
 			clsTopMostMessageBox.Show("Wenn Sie den Info-Stick im >> Fix-Modus << starten," & vbLf & "werden keine Pfadeinstellungen aktualisiert und auch" & vbLf & "keine Ergänzungen des Menüs  gespeichert. Das ist vor" & vbLf & "allem dann sinnvoll, wenn Sie den Info-Stick von einer" & vbLf & "eingebauten Festplatte aus betreiben und nicht gerade" & vbLf & "zusätzliche Software installiert haben." & vbLf & vbLf & "Vorteil: Der Start bis zur Anzeige des Menüs wird dauert nur" & vbLf & "sehr kurz - auch wenn sie viele Programme installiert haben." & vbLf & vbLf & "Nachteil: Nach einer Softwareinstallation wird dieses Programm" & vbLf & "nicht im Menü angezeigt. Es reicht aber aus, nach einer" & vbLf & "Installation einmal den Info-Stick im Flexibel-Modus zu" & vbLf & "starten. Anschließend kann wieder in den Fix-Modus umgeschaltet werden.", "Was bedeutet >>Start im Fix Modus << ?", MessageBoxButtons.OK, MessageBoxIcon.Information)
 		End If
 	End Sub
@@ -1366,16 +1366,16 @@ Partial Class MainForm
 			mKeineNews = True
 			Call prznofkInfoUpdate()
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
-			Dim mDateiname = New System.IO.StreamWriter(mFileName)
-			mDateiname.WriteLine(nofkfinfo & mStartVersion.Trim)
-			mDateiname.Close()
+			Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+			meinStreamWriter.WriteLine(nofkfinfo & mStartVersion.Trim)
+			meinStreamWriter.Close()
 		Else
 			mKeineNews = False
 			Call prznofkInfoUpdate()
 			mFileName = mInstalVerzeichnisBackSlash & "Programme\PStart\Settings\StartVersion.txt"
-			Dim mDateiname = New System.IO.StreamWriter(mFileName)
-			mDateiname.WriteLine(nofkfinfo & mStartVersion.Trim)
-			mDateiname.Close()
+			Dim meinStreamWriter = New System.IO.StreamWriter(mFileName)
+			meinStreamWriter.WriteLine(nofkfinfo & mStartVersion.Trim)
+			meinStreamWriter.Close()
 		End If
 	End Sub
 
