@@ -1411,14 +1411,10 @@ Partial Class MainForm
 			Case "Progr"
 				Dim mLesezeilen() As String = File.ReadAllLines(mFileNameDownloadbareProgramme)
 				If Rechts(lvDownloadAngebot.Columns(e.Column).Text, 1) = "↑" Then
-					Dim mSorter As ColumnSorter
-					mSorter = New ColumnSorter(New Integer() {-3, 5})
-					Array.Sort(mLesezeilen, mSorter)
+					Array.Sort(mLesezeilen, New ColumnSorter(New Integer() {-3, 5}))
 					lvDownloadAngebot.Columns(e.Column).Text = "Programmname ↓"
 				Else
-					Dim mSorter As ColumnSorter
-					mSorter = New ColumnSorter(New Integer() {3, -5})
-					Array.Sort(mLesezeilen, mSorter)
+					Array.Sort(mLesezeilen, New ColumnSorter(New Integer() {3, -5}))
 					lvDownloadAngebot.Columns(e.Column).Text = "Programmname ↑"
 				End If
 				File.WriteAllLines(mFileNameDownloadbareProgramme, mLesezeilen)
@@ -1431,14 +1427,10 @@ Partial Class MainForm
 
 				Dim mLesezeilen() As String = File.ReadAllLines(mFileNameDownloadbareProgramme)
 				If Rechts(lvDownloadAngebot.Columns(e.Column).Text, 1) = "↑" Then
-					Dim mSorter As ColumnSorter
-					mSorter = New ColumnSorter(New Integer() {-4, 5})
-					Array.Sort(mLesezeilen, mSorter)
+					Array.Sort(mLesezeilen, New ColumnSorter(New Integer() {-4, 5}))
 					lvDownloadAngebot.Columns(e.Column).Text = "Version ↓"
 				Else
-					Dim mSorter As ColumnSorter
-					mSorter = New ColumnSorter(New Integer() {4, -5})
-					Array.Sort(mLesezeilen, mSorter)
+					Array.Sort(mLesezeilen, New ColumnSorter(New Integer() {4, -5}))
 					lvDownloadAngebot.Columns(e.Column).Text = "Version ↑"
 				End If
 				File.WriteAllLines(mFileNameDownloadbareProgramme, mLesezeilen)
@@ -1451,14 +1443,10 @@ Partial Class MainForm
 
 				Dim mLesezeilen() As String = File.ReadAllLines(mFileNameDownloadbareProgramme)
 				If Rechts(lvDownloadAngebot.Columns(e.Column).Text, 1) = "↑" Then
-					Dim mSorter As ColumnSorter
-					mSorter = New ColumnSorter(New Integer() {-1, 5})
-					Array.Sort(mLesezeilen, mSorter)
+					Array.Sort(mLesezeilen, New ColumnSorter(New Integer() {-1, 5}))
 					lvDownloadAngebot.Columns(e.Column).Text = "Rubrik ↓"
 				Else
-					Dim mSorter As ColumnSorter
-					mSorter = New ColumnSorter(New Integer() {1, -5})
-					Array.Sort(mLesezeilen, mSorter)
+					Array.Sort(mLesezeilen, New ColumnSorter(New Integer() {1, -5}))
 					lvDownloadAngebot.Columns(e.Column).Text = "Rubrik ↑"
 				End If
 				File.WriteAllLines(mFileNameDownloadbareProgramme, mLesezeilen)
@@ -1471,14 +1459,10 @@ Partial Class MainForm
 
 				Dim mLesezeilen() As String = File.ReadAllLines(mFileNameDownloadbareProgramme)
 				If Rechts(lvDownloadAngebot.Columns(e.Column).Text, 1) = "↓" Then
-					Dim mSorter As ColumnSorter
-					mSorter = New ColumnSorter(New Integer() {5, -1})
-					Array.Sort(mLesezeilen, mSorter)
+					Array.Sort(mLesezeilen, New ColumnSorter(New Integer() {5, -1}))
 					lvDownloadAngebot.Columns(e.Column).Text = "bereitgest. ab ↑"
 				Else
-					Dim mSorter As ColumnSorter
-					mSorter = New ColumnSorter(New Integer() {-5, 1})
-					Array.Sort(mLesezeilen, mSorter)
+					Array.Sort(mLesezeilen, New ColumnSorter(New Integer() {-5, 1}))
 					lvDownloadAngebot.Columns(e.Column).Text = "bereitgest. ab ↓"
 				End If
 				File.WriteAllLines(mFileNameDownloadbareProgramme, mLesezeilen)
