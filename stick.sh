@@ -8,12 +8,12 @@ repo=$(cd "$(dirname "$0")" && pwd)
 dir=$(realpath -m "$2")
 case $1 in
 layout)
-  for p in 001_Start/src/Start.vbproj 002_Verwaltung/src/Verwaltung.vbproj stubs/Menue/Menue.vbproj stubs/Ereignisanzeige/Ereignisanzeige.vbproj; do
+  for p in Start/src/Start.vbproj Verwaltung/src/Verwaltung.vbproj stubs/Menue/Menue.vbproj stubs/Ereignisanzeige/Ereignisanzeige.vbproj; do
     dotnet build -c Release -nologo -v q "$repo/$p" >/dev/null
   done
   mkdir -p "$dir" && cp -r "$repo/stick/." "$dir" && find "$dir" -name .gitkeep -delete
-  cp "$repo/001_Start/src/bin/Release/net48/Start.exe" "$dir/"
-  cp "$repo"/002_Verwaltung/src/bin/Release/net48/*.{exe,dll,config} "$dir/Programme/PStart/"
+  cp "$repo/Start/src/bin/Release/net48/Start.exe" "$dir/"
+  cp "$repo"/Verwaltung/src/bin/Release/net48/*.{exe,dll,config} "$dir/Programme/PStart/"
   cp "$repo/stubs/Menue/bin/Release/net48/Start.exe" "$repo/stubs/Ereignisanzeige/bin/Release/net48/Ereignisanzeige.exe" "$dir/Programme/PStart/"
   mkdir -p "$dir/Programme/7-Zip" && cp "$repo/stubs/bin/7z.exe" "$dir/Programme/7-Zip/"
   printf '%s\r\n' "$dir/EigeneDateien" > "$dir/Programme/PStart/Settings/aktuellesEigeneDateienVerzeichnis.txt" ;;

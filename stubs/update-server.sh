@@ -27,8 +27,8 @@ def pack(name, files):
 for folder in ('BlueJ', 'Java', 'NotepadPP'):
     pack(folder + '.zip', {folder + '/' + folder + '.txt': folder + '\r\n', folder + '/' + folder + '.ico': ico})
 pack('allgemein.zip', {'Hilfe_und_Dokumentation/Hinweise.txt': 'Hinweise zum Informatikstick\r\n'})
-pack('verwaltung.zip', {'Verwaltung.exe': open(repo + '/002_Verwaltung/src/bin/Release/net48/Verwaltung.exe', 'rb').read()})
-pack('start.zip', {'Start.exe': open(repo + '/001_Start/src/bin/Release/net48/Start.exe', 'rb').read()})
+pack('verwaltung.zip', {'Verwaltung.exe': open(repo + '/Verwaltung/src/bin/Release/net48/Verwaltung.exe', 'rb').read()})
+pack('start.zip', {'Start.exe': open(repo + '/Start/src/bin/Release/net48/Start.exe', 'rb').read()})
 PY
 [ -z "$3" ] || printf 'http://127.0.0.1:%s\r\n' "$2" > "$3/Programme/PStart/Settings/UpdateControlURL.txt"
 exec python3 -m http.server "$2" --bind 127.0.0.1
